@@ -315,7 +315,7 @@ Public Class appwindow
         ' InvokeRequired required compares the thread ID of the
         ' calling thread to the thread ID of the creating thread.
         ' If these threads are different, it returns true.
-        If Me.lyricbox.InvokeRequired Then
+        If Me.InvokeRequired Then
             Dim d As New SetTextCallback(AddressOf UpdateLyric)
             Me.Invoke(d, New Object() {text})
         Else
@@ -327,7 +327,7 @@ Public Class appwindow
         ' InvokeRequired required compares the thread ID of the
         ' calling thread to the thread ID of the creating thread.
         ' If these threads are different, it returns true.
-        If Me.lyricbox.InvokeRequired Then
+        If Me.InvokeRequired Then
             Dim d As New SetsearchCallback(AddressOf searchlbox)
             Me.Invoke(d, New Object() {text})
         Else
@@ -355,6 +355,7 @@ Public Class appwindow
             LinkLabel2.Visible = False
             lyricbox.Visible = False
             plock = False
+            lyric = Nothing
             query = searchbox.Text
             'starting new thread to get lyric asynchronously
             ProgressBar1.Visible = True
