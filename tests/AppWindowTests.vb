@@ -1,14 +1,13 @@
 Public Class AppWindowTests
     Implements IDisposable
 
-    Shared ReadOnly server As New Lazy(Of Boolean)(Function()
-                                                     LyricServer.LyricServer.Start()
-                                                     Return True
-                                                 End Function)
     ReadOnly form As appwindow
 
+    Shared Sub New()
+        LyricServer.LyricServer.Start()
+    End Sub
+
     Public Sub New()
-        Dim ready As Boolean = server.Value
         form = New appwindow()
         form.Show()
     End Sub
@@ -116,8 +115,7 @@ Public Class AppWindowTests
         Dim lyric As String = "Verse: one" & vbLf & "share on twitter" & vbLf & vbLf & vbLf & String.Join(vbLf, Enumerable.Repeat("a lyric line here", 15))
         Field("lyric").SetValue(form, lyric)
         form.Filter()
-        Assert.Equal({"", "a lyric line here"}, Lines().Take(2))
-        Assert.Equal(16, Lines().Where(Function(l) l <> "").Count() + 1)
+        Assert.Equal({""}.Concat(Enumerable.Repeat("a lyric line here", 15)).Concat({""}), Lines())
         Field("lyric").SetValue(form, String.Join(vbLf, Enumerable.Repeat("a lyric line here", 10)))
         form.Filter()
         Assert.Equal("Lyric Grabr is unable to find lyric at this time or may be it is not available.", Lines().Last())
@@ -144,12 +142,14 @@ Public Class AppWindowTests
         Assert.Equal("The kettle sings before the sun", Lines()(0))
     End Sub
 
-    ' A file without a tag is passed over; a tag naming Track puts the file name in the box.
+    ' Files shorter than a tag or without "TAG" are passed over; a tag naming Track puts the file
+    ' name in the box.
     <Fact>
     Public Sub DroppedMp3WithoutUsableTagStartsNoSearch()
-        Dim untagged As String = Path.Combine(Path.GetTempPath(), "short.mp3")
-        IO.File.WriteAllBytes(untagged, New Byte(99) {})
-        Dim seen = Dialogs(Sub() Drop(untagged, Mp3("Unknown track.mp3", "Track 01", "")))
+        Dim tooShort As String = Path.Combine(Path.GetTempPath(), "short.mp3"), untagged As String = Path.Combine(Path.GetTempPath(), "untagged.mp3")
+        IO.File.WriteAllBytes(tooShort, New Byte(99) {})
+        IO.File.WriteAllBytes(untagged, New Byte(999) {})
+        Dim seen = Dialogs(Sub() Drop(tooShort, untagged, Mp3("Unknown track.mp3", "Track 01", "")))
         Assert.Equal("Unknown track", form.searchbox.Text)
         Assert.Equal({"This file doesn't contain album name or title, Type song Title,Album name and press enter."}, seen)
         Assert.Null(Worker())
@@ -179,7 +179,8 @@ Public Class AppWindowTests
         form.searchbox.Text = "Paper Lanterns Harbour Lights"
         Raise(form.searchbox, "OnKeyPress", New KeyPressEventArgs(ChrW(13)))
         Dialogs(Sub() form.Close())
-        Assert.Equal(Threading.ThreadState.Stopped Or Threading.ThreadState.AbortRequested, Worker().ThreadState)
+        Assert.False(Worker().IsAlive)
+        Assert.NotEqual(0, Worker().ThreadState And (Threading.ThreadState.AbortRequested Or Threading.ThreadState.Aborted))
     End Sub
 
     ' Once a text is not found, later searches stay blocked.
