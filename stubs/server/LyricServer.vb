@@ -5,7 +5,8 @@ Public Module LyricServer
     Public Const Port As Integer = 8123
 
     Class Post
-        Public Url, Title As String
+        Public Url As Uri
+        Public Title As String
         Public Lines As New List(Of String)
     End Class
 
@@ -23,7 +24,7 @@ Public Module LyricServer
             While reader.Peek <> -1
                 Dim line As String = reader.ReadLine()
                 If line.StartsWith("http://") Then
-                    posts.Add(New Post With {.Url = line, .Title = reader.ReadLine()})
+                    posts.Add(New Post With {.Url = New Uri(line), .Title = reader.ReadLine()})
                 Else
                     posts.Last().Lines.Add(line)
                 End If
@@ -46,9 +47,9 @@ Public Module LyricServer
         Dim html As String = Nothing
         If url.AbsolutePath = "/search" Then
             html = "<html><body><div id=""ires"">" & String.Concat(Search(context.Request.QueryString("q")).Select(
-                Function(p) "<h3><a href=""" & p.Url & """>" & WebUtility.HtmlEncode(p.Title) & "</a></h3>")) & "</div></body></html>"
+                Function(p) "<h3><a href=""" & p.Url.AbsoluteUri & """>" & WebUtility.HtmlEncode(p.Title) & "</a></h3>")) & "</div></body></html>"
         Else
-            Dim post As Post = posts.Find(Function(p) New Uri(p.Url).Host = url.Host AndAlso New Uri(p.Url).AbsolutePath = url.AbsolutePath)
+            Dim post As Post = posts.Find(Function(p) p.Url.Host = url.Host AndAlso p.Url.AbsolutePath = url.AbsolutePath)
             If post IsNot Nothing Then
                 html = "<html><body><h3 class=""post-title"">" & WebUtility.HtmlEncode(post.Title) & "</h3><div class=""post-body entry-content"">" &
                     String.Join("<br>", post.Lines.Select(AddressOf WebUtility.HtmlEncode)) & "</div></body></html>"
@@ -74,7 +75,7 @@ Public Module LyricServer
             End If
         Next
         Return From p In posts
-               Where New Uri(p.Url).Host.EndsWith(site)
+               Where p.Url.Host.EndsWith(site)
                Let found = Regex.Split((p.Title & " " & String.Join(" ", p.Lines)).ToLower(), "\W+")
                Let score = words.Where(Function(w) found.Contains(w)).Count()
                Where score > 0
