@@ -23,7 +23,7 @@ Public Class appwindow
     Dim nolyric As Boolean = False
     Dim start As Integer = 0
     Dim indexOfSearchText As Integer = 0
-    Dim power As String
+    Dim power As String = ""
     Dim Thrd As Thread = Nothing
     Dim thrdflasg As Boolean
     Dim searchtitle, searchalbum As String
@@ -258,15 +258,22 @@ Public Class appwindow
         Return allTDElement
     End Function
     Public Sub getlyrics()
+        ' Searches run one at a time, as they share the fields; a waiting one then reads the newest
+        ' query.
+        Monitor.Enter(list)
         Try
             Dim _str As String = query
             ' get the html of query result page
-            Dim retstr As String = GetPage("http://www.google.co.in/search?sourceid=chrome&ie=UTF-8&q=" + _str + "+lyrics+site:blogspot.com")
+            Dim retstr As String = GetPage("http://www.google.co.in/search?sourceid=chrome&ie=UTF-8&q=" + Uri.EscapeDataString(_str) + "+lyrics+site:blogspot.com")
             UpdateProgress(15)
 
             Dim allTDElement As IHTMLElementCollection = parseMyHtml(retstr, "div")
 
             UpdateProgress(25)
+            ' Each search starts with no links and no lyric, so a page without the results block
+            ' (or a failed fetch) ends with no lyric.
+            i = 0
+            lyric = Nothing
             For Each tag As IHTMLElement In allTDElement
                 ' Search the target content with the help of id
                 If tag.id = "ires" Then
@@ -274,19 +281,21 @@ Public Class appwindow
                     ' Get the links from the content with the help of regular expreesion
                     Dim urls As String = GetLinks(tag.outerHTML)
                     UpdateProgress(45)
-                    ' The order matters: GetLyric sets lyric and power, Filter reads lyric, and
-                    ' searchlbox shows power.
-                    GetLyric()
-                    UpdateProgress(85)
-                    Filter()
-                    UpdateProgress(100)
-                    searchlbox(power)
                     Exit For
                 End If
             Next
+            ' The order matters: GetLyric sets lyric and power, Filter reads lyric, and
+            ' searchlbox shows power.
+            GetLyric()
+            UpdateProgress(85)
+            Filter()
+            UpdateProgress(100)
+            searchlbox(power)
         Catch ex As Exception
             MsgBox("There is a Problem Fetching Lyric. Please check song name and album name, try to add some more words and search again")
             MsgBox(ex.Message)
+        Finally
+            Monitor.Exit(list)
         End Try
     End Sub
 
@@ -336,6 +345,7 @@ Public Class appwindow
                 text = text.Substring(0, 40) + ".."
             End If
             LinkLabel2.Text = "Powered By: " + text
+            RemoveHandler LinkLabel2.Click, AddressOf powered
             AddHandler LinkLabel2.Click, AddressOf powered
             LinkLabel2.Visible = True
             Label1.Visible = False
@@ -355,7 +365,6 @@ Public Class appwindow
             LinkLabel2.Visible = False
             lyricbox.Visible = False
             plock = False
-            lyric = Nothing
             query = searchbox.Text
             'starting new thread to get lyric asynchronously
             ProgressBar1.Visible = True
@@ -422,13 +431,13 @@ Public Class appwindow
     End Sub
 
     ''' <summary>
-    ''' This handles MouseClick. The first click clears the placeholder; later clicks restore the
-    ''' text saved on MouseLeave.
+    ''' This handles MouseClick. The first click clears the placeholder; a later click in an empty
+    ''' box restores the text saved on MouseLeave.
     ''' </summary>
     Private Sub searchbox_TextChanged(sender As Object, e As System.EventArgs) Handles searchbox.MouseClick
         If searchbox.Text = "Type song name and album name" Then
             searchbox.Text = ""
-        Else
+        ElseIf searchbox.Text = "" Then
             searchbox.Text = stext
         End If
     End Sub

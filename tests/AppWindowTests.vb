@@ -30,18 +30,18 @@ Public Class AppWindowTests
     ' returns the dialogs' messages or titles.
     Function Dialogs(ByVal act As Action) As List(Of String)
         Dim seen As New List(Of String)
-        Dim timer As New System.Windows.Forms.Timer With {.Interval = 100}
-        AddHandler timer.Tick, Sub()
-                                   For Each dialog As Form In Application.OpenForms.Cast(Of Form).Where(Function(f) f.Modal).ToList()
-                                       Dim message As FieldInfo = dialog.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
-                                       seen.Add(If(message Is Nothing, dialog.Text, CStr(message.GetValue(dialog))))
-                                       dialog.BeginInvoke(New MethodInvoker(AddressOf dialog.Close))
-                                   Next
-                               End Sub
-        timer.Start()
-        act()
-        WaitFor(Function() Worker() Is Nothing OrElse Not Worker().IsAlive)
-        timer.Dispose()
+        Using timer As New System.Windows.Forms.Timer With {.Interval = 100}
+            AddHandler timer.Tick, Sub()
+                                       For Each dialog As Form In Application.OpenForms.Cast(Of Form).Where(Function(f) f.Modal).ToList()
+                                           Dim message As FieldInfo = dialog.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
+                                           seen.Add(If(message Is Nothing, dialog.Text, CStr(message.GetValue(dialog))))
+                                           dialog.BeginInvoke(New MethodInvoker(AddressOf dialog.Close))
+                                       Next
+                                   End Sub
+            timer.Start()
+            act()
+            WaitFor(Function() Worker() Is Nothing OrElse Not Worker().IsAlive)
+        End Using
         Return seen
     End Function
 
@@ -98,6 +98,34 @@ Public Class AppWindowTests
         Assert.Equal("Powered By: inkandchorus.blogspot.com", form.LinkLabel2.Text)
         Assert.Equal("The kettle sings before the sun", Lines()(0))
         Search("Zebra Xylophone", False)
+        Assert.Equal("Lyric Grabr is unable to find lyric at this time or may be it is not available.", Lines().Last())
+    End Sub
+
+    ' A second Enter during a search waits for the running one, so the two don't mix, and the
+    ' newest search is shown last.
+    <Fact>
+    Public Sub SecondSearchDuringASearchShowsItsOwnLyric()
+        form.searchbox.Text = "Paper Lanterns Harbour Lights"
+        Raise(form.searchbox, "OnKeyPress", New KeyPressEventArgs(ChrW(13)))
+        Dim first As Thread = Worker()
+        Assert.Empty(Dialogs(Sub()
+                                 Search("Copper Kettle Morning Slow River", False)
+                                 WaitFor(Function() Not first.IsAlive)
+                             End Sub))
+        Assert.Equal("Powered By: inkandchorus.blogspot.com", form.LinkLabel2.Text)
+        Assert.Equal("The kettle sings before the sun", Lines()(0))
+    End Sub
+
+    ' A search page that can't be fetched ends as a search with no result, and needs no site name.
+    <Fact>
+    Public Sub UnreachableSearchShowsNoLyric()
+        Dim proxy As IWebProxy = WebRequest.DefaultWebProxy
+        WebRequest.DefaultWebProxy = New WebProxy("http://127.0.0.1:1")
+        Try
+            Assert.Empty(Dialogs(Sub() Search("Paper Lanterns Harbour Lights", False)))
+        Finally
+            WebRequest.DefaultWebProxy = proxy
+        End Try
         Assert.Equal("Lyric Grabr is unable to find lyric at this time or may be it is not available.", Lines().Last())
     End Sub
 
@@ -160,7 +188,8 @@ Public Class AppWindowTests
         Assert.Equal({"About Lyric Grabr"}, Dialogs(Sub() Raise(form.LinkLabel1, "OnLinkClicked", New LinkLabelLinkClickedEventArgs(form.LinkLabel1.Links(0)))))
     End Sub
 
-    ' The first click clears the placeholder; a later click brings back what MouseLeave saved.
+    ' The first click clears the placeholder; a later click keeps typed text and brings back what
+    ' MouseLeave saved only into an empty box.
     <Fact>
     Public Sub SearchBoxPlaceholderClearsOnFirstClick()
         Dim click As New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0)
@@ -168,7 +197,10 @@ Public Class AppWindowTests
         Assert.Equal("", form.searchbox.Text)
         form.searchbox.Text = "Paper Lanterns"
         Raise(form.searchbox, "OnMouseLeave", EventArgs.Empty)
-        form.searchbox.Text = "Paper"
+        form.searchbox.Text = "Paper Lanterns Harbour Lights"
+        Raise(form.searchbox, "OnMouseClick", click)
+        Assert.Equal("Paper Lanterns Harbour Lights", form.searchbox.Text)
+        form.searchbox.Text = ""
         Raise(form.searchbox, "OnMouseClick", click)
         Assert.Equal("Paper Lanterns", form.searchbox.Text)
     End Sub
