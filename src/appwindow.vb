@@ -25,23 +25,23 @@ Public Class appwindow
     Dim indexOfSearchText As Integer = 0
     Dim power As String = ""
     Dim Thrd As Thread = Nothing
-    Dim thrdflasg As Boolean
+    Dim thrdflag As Boolean
     Dim searchtitle, searchalbum As String
     Dim stext As String = ""
 
     Private Sub appwindow_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
-        If thrdflasg = True Then
+        If thrdflag = True Then
             ' Abort raises ThreadAbortException in the worker.
             Thrd.Abort()
         End If
     End Sub
-    Private Sub Form1_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub appwindow_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         lyricbox.ForeColor = Color.White
         Label1.BackColor = Color.FromArgb(67, 78, 83)
         lyricbox.BackColor = Color.FromArgb(67, 78, 83)
     End Sub
 
-    Private Sub TextBox1_KeyPress(sender As Object, eventargs As KeyPressEventArgs) Handles searchbox.KeyPress
+    Private Sub searchbox_KeyPress(sender As Object, eventargs As KeyPressEventArgs) Handles searchbox.KeyPress
         Select Case (eventargs.KeyChar)
             ' Enter starts a search.
             Case Chr(13)
@@ -382,13 +382,13 @@ Public Class appwindow
                 Thrd.Start()
                 ' This flag lets FormClosing abort the worker so that it stops calling Invoke on
                 ' the closing form.
-                thrdflasg = True
+                thrdflag = True
             End If
         End If
     End Sub
 
 
-    Private Sub Form1_DragEnter(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles MyBase.DragEnter
+    Private Sub appwindow_DragEnter(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles MyBase.DragEnter
 
         If e.Data.GetDataPresent(DataFormats.FileDrop) Then
             e.Effect = DragDropEffects.Copy
@@ -397,7 +397,7 @@ Public Class appwindow
         End If
     End Sub
 
-    Private Sub Form1_DragDrop(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles MyBase.DragDrop
+    Private Sub appwindow_DragDrop(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles MyBase.DragDrop
         If e.Data.GetDataPresent(DataFormats.FileDrop) Then
             Dim files As String() = DirectCast(e.Data.GetData(DataFormats.FileDrop), String())
 
@@ -431,10 +431,10 @@ Public Class appwindow
     End Sub
 
     ''' <summary>
-    ''' This handles MouseClick. The first click clears the placeholder; a later click in an empty
-    ''' box restores the text saved on MouseLeave.
+    ''' The first click clears the placeholder; a later click in an empty box restores the text
+    ''' saved on MouseLeave.
     ''' </summary>
-    Private Sub searchbox_TextChanged(sender As Object, e As System.EventArgs) Handles searchbox.MouseClick
+    Private Sub searchbox_MouseClick(sender As Object, e As System.EventArgs) Handles searchbox.MouseClick
         If searchbox.Text = "Type song name and album name" Then
             searchbox.Text = ""
         ElseIf searchbox.Text = "" Then
