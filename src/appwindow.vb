@@ -82,7 +82,7 @@ Public Class appwindow
     End Function
 
     Public Sub Filter()
-        Dim flag As Boolean = True, new1 As String = ""
+        Dim flag As Boolean = True, filtered As String = ""
         Dim txtread As StringReader
         ' Retries until the reader exists. A null lyric becomes an empty reader, so Filter still
         ' runs and reports no lyric.
@@ -105,7 +105,7 @@ Public Class appwindow
                 ' The test is case-sensitive. Any line with a colon or hyphen is dropped,
                 ' including lyric lines.
                 If Not line1.Contains(":") AndAlso Not line1.Contains("-") AndAlso Not line1.Contains("blogspot") AndAlso Not line1.Contains("email") AndAlso Not line1.Contains("facebook") AndAlso Not line1.Contains("twitter") AndAlso Not line1.Contains("share") Then
-                    new1 = new1 & "   " & line1 & vbNewLine
+                    filtered = filtered & "   " & line1 & vbNewLine
                 End If
                 ' flag is set even when the line was dropped, so one blank line may follow it.
                 flag = True
@@ -113,18 +113,18 @@ Public Class appwindow
                 ' Runs of blank lines collapse to one, because a blank line is kept only after a
                 ' non-blank line.
                 If flag Then
-                    new1 = new1 & "   " & line1 & vbNewLine
+                    filtered = filtered & "   " & line1 & vbNewLine
                     flag = False
                 End If
             End If
         End While
         ' Each kept line adds three spaces and a two-character newline. For example, 20 lines of
         ' 10 characters give 20 × 15 = 300, just enough to count as a lyric.
-        If new1.Length < 300 Then
-            new1 = vbNewLine & vbNewLine & vbNewLine & vbNewLine & vbNewLine & "Lyric Grabr is unable to find lyric at this time or may be it is not available."
+        If filtered.Length < 300 Then
+            filtered = vbNewLine & vbNewLine & vbNewLine & vbNewLine & vbNewLine & "Lyric Grabr is unable to find lyric at this time or may be it is not available."
             nolyric = True
         End If
-        UpdateLyric(new1)
+        UpdateLyric(filtered)
         plock = True
     End Sub
 
@@ -138,23 +138,23 @@ Public Class appwindow
                 power = sites(entry)
                 Dim LyricPageHtml As String = GetPage(urls(entry).ToString())
                 UpdateProgress(50)
-                Dim allTDElements As IHTMLElementCollection = parseMyHtml(LyricPageHtml, "div")
+                Dim divElements As IHTMLElementCollection = parseMyHtml(LyricPageHtml, "div")
                 UpdateProgress(60)
-                For Each tag As IHTMLElement In allTDElements
+                For Each tag As IHTMLElement In divElements
                     ' The class name must match this exact string; other blog layouts yield
                     ' nothing.
                     If tag.className = "post-body entry-content" Then
                         If Not tag.outerText.Equals("") Then
-                            Dim regex As New Regex("<a.*?href=[""'](?<url>.*?)[""'].*?>(?<name>.*?)</a>", RegexOptions.IgnoreCase)
-                            Dim regex1 As New Regex("<script.*?src=[""'](?<url>.*?)[""'].*?>(?<name>.*?)</script>", RegexOptions.IgnoreCase)
-                            Dim matches1 As MatchCollection = regex.Matches(tag.outerText)
-                            Dim matches As MatchCollection = regex1.Matches(tag.outerText)
+                            Dim linkRegex As New Regex("<a.*?href=[""'](?<url>.*?)[""'].*?>(?<name>.*?)</a>", RegexOptions.IgnoreCase)
+                            Dim scriptRegex As New Regex("<script.*?src=[""'](?<url>.*?)[""'].*?>(?<name>.*?)</script>", RegexOptions.IgnoreCase)
+                            Dim linkMatches As MatchCollection = linkRegex.Matches(tag.outerText)
+                            Dim scriptMatches As MatchCollection = scriptRegex.Matches(tag.outerText)
 
-                            For Each m As Match In matches1
+                            For Each m As Match In linkMatches
                                 tag.outerText = tag.outerText.Replace(m.ToString(), "")
                             Next
 
-                            For Each m As Match In matches
+                            For Each m As Match In scriptMatches
                                 tag.outerText = tag.outerText.Replace(m.ToString(), "")
                             Next
                             ' Posts containing "Download" are passed over. The first accepted post
@@ -178,14 +178,14 @@ Public Class appwindow
     ' Parse the html from the atozsongslyrics.blogspot.com
     Public Function GetLinks(ByVal html As String) As String
 
-        Dim retstr As String = "", urlss() As String
+        Dim retstr As String = "", urlParts() As String
 
         ' get the tags to be parsed to get the urls
-        Dim allTDElement As IHTMLElementCollection = parseMyHtml(html, "h3")
+        Dim h3Elements As IHTMLElementCollection = parseMyHtml(html, "h3")
 
         ' for every tag in the collection attach its html 
         ' to the string which will be parsed later
-        For Each mytag As Object In allTDElement
+        For Each mytag As Object In h3Elements
             retstr += mytag.outerHTML
         Next
 
@@ -201,8 +201,8 @@ Public Class appwindow
         retstr = ""
         While match.Success
             Try
-                Dim urlss1 As String = match.Groups(1).Value
-                urlss = urlss1.Split("/")
+                Dim url As String = match.Groups(1).Value
+                urlParts = url.Split("/")
 
                 ' Both arrays grow by one slot per match so that urls(k) and sites(k) stay paired.
                 ReDim Preserve urls(i)
@@ -211,8 +211,8 @@ Public Class appwindow
                 'for ex: http://www.bollywoodeasy.com/dhoom2-lyrics/ - urls
                 'for ex: bollywoodeasy.com  - sites
                 urls(i) = match.Groups(1).Value
-                sites(i) = urlss(2)
-                retstr += urlss(2) & " " & match.Groups(1).Value & vbNewLine
+                sites(i) = urlParts(2)
+                retstr += urlParts(2) & " " & match.Groups(1).Value & vbNewLine
                 match = match.NextMatch()
                 i = i + 1
             Catch ex As Exception
@@ -252,10 +252,10 @@ Public Class appwindow
         oHtmlDocument.write(New Object() {htmlToParse})
         oHtmlDocument.close()
         Dim _body As IHTMLElement = oHtmlDocument.body
-        Dim jAllElements As IHTMLElementCollection = _body.all
-        Dim allTDElement As IHTMLElementCollection = jAllElements.tags(tag)
+        Dim allElements As IHTMLElementCollection = _body.all
+        Dim tagElements As IHTMLElementCollection = allElements.tags(tag)
 
-        Return allTDElement
+        Return tagElements
     End Function
     Public Sub getlyrics()
         ' Searches run one at a time, as they share the fields; a waiting one then reads the newest
@@ -267,14 +267,14 @@ Public Class appwindow
             Dim retstr As String = GetPage("http://www.google.co.in/search?sourceid=chrome&ie=UTF-8&q=" + Uri.EscapeDataString(_str) + "+lyrics+site:blogspot.com")
             UpdateProgress(15)
 
-            Dim allTDElement As IHTMLElementCollection = parseMyHtml(retstr, "div")
+            Dim divElements As IHTMLElementCollection = parseMyHtml(retstr, "div")
 
             UpdateProgress(25)
             ' Each search starts with no links and no lyric, so a page without the results block
             ' (or a failed fetch) ends with no lyric.
             i = 0
             lyric = Nothing
-            For Each tag As IHTMLElement In allTDElement
+            For Each tag As IHTMLElement In divElements
                 ' Search the target content with the help of id
                 If tag.id = "ires" Then
                     UpdateProgress(30)
