@@ -129,14 +129,14 @@ Public Class appwindow
     End Sub
 
     Private Sub GetLyric()
-        Dim entry As Integer = 0, count As Integer = 0
+        Dim entry As Integer = 0
         ' Visits the first i entries left by GetLinks. power is set before each fetch, so it names
         ' the last site tried even when no post was accepted.
-        For entry = count To (i - 1) Step 1
+        For entry = 0 To i - 1
             ' Hits from the search's own blog are skipped.
             If (Not sites(entry).Equals("atozsongslyrics.blogspot.com")) Then
                 power = sites(entry)
-                Dim LyricPageHtml As String = GetPage(urls(entry).ToString())
+                Dim LyricPageHtml As String = GetPage(urls(entry))
                 UpdateProgress(50)
                 Dim divElements As IHTMLElementCollection = parseMyHtml(LyricPageHtml, "div")
                 UpdateProgress(60)
@@ -262,9 +262,8 @@ Public Class appwindow
         ' query.
         Monitor.Enter(list)
         Try
-            Dim _str As String = query
             ' get the html of query result page
-            Dim retstr As String = GetPage("http://www.google.co.in/search?sourceid=chrome&ie=UTF-8&q=" + Uri.EscapeDataString(_str) + "+lyrics+site:blogspot.com")
+            Dim retstr As String = GetPage("http://www.google.co.in/search?sourceid=chrome&ie=UTF-8&q=" + Uri.EscapeDataString(query) + "+lyrics+site:blogspot.com")
             UpdateProgress(15)
 
             Dim divElements As IHTMLElementCollection = parseMyHtml(retstr, "div")
@@ -279,7 +278,7 @@ Public Class appwindow
                 If tag.id = "ires" Then
                     UpdateProgress(30)
                     ' Get the links from the content with the help of regular expreesion
-                    Dim urls As String = GetLinks(tag.outerHTML)
+                    GetLinks(tag.outerHTML)
                     UpdateProgress(45)
                     Exit For
                 End If
