@@ -21,8 +21,8 @@ Public Class MP3ID3v1
         Dim latin1 As Encoding = Encoding.GetEncoding("ISO-8859-1")
         If latin1.GetString(tag, 0, 3) <> "TAG" Then Exit Sub
         TagExists = True
-        title = latin1.GetString(tag, 3, 30).TrimEnd(Chr(0), " "c)
-        album = latin1.GetString(tag, 63, 30).TrimEnd(Chr(0), " "c)
+        title = latin1.GetString(tag, 3, 30).TrimEnd(ControlChars.NullChar, " "c)
+        album = latin1.GetString(tag, 63, 30).TrimEnd(ControlChars.NullChar, " "c)
     End Sub
 
     Default Public ReadOnly Property Item(ByVal frame As FrameTypes) As String

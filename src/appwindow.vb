@@ -44,10 +44,10 @@ Public Class appwindow
     Private Sub searchbox_KeyPress(sender As Object, eventargs As KeyPressEventArgs) Handles searchbox.KeyPress
         Select Case (eventargs.KeyChar)
             ' Enter starts a search.
-            Case Chr(13)
+            Case ControlChars.Cr
                 startsearch()
 
-            Case Chr(0) : eventargs.Handled = True
+            Case ControlChars.NullChar : eventargs.Handled = True
         End Select
     End Sub
 
@@ -277,7 +277,7 @@ Public Class appwindow
                 ' Search the target content with the help of id
                 If tag.id = "ires" Then
                     UpdateProgress(30)
-                    ' Get the links from the content with the help of regular expreesion
+                    ' Get the links from the content with the help of regular expression
                     GetLinks(tag.outerHTML)
                     UpdateProgress(45)
                     Exit For
